@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for frmConfigWindow.xaml
+''' </summary>
+Public Class frmConfigWindow
+
+End Class

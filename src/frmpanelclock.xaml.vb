@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for frmPanelClock.xaml
+''' </summary>
+Public Class frmPanelClock
+
+End Class

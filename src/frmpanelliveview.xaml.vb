@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for frmPanelLiveView.xaml
+''' </summary>
+Public Class frmPanelLiveView
+
+End Class

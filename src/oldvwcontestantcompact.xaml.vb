@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for OLDvwContestantCompact.xaml
+''' </summary>
+Public Class OLDvwContestantCompact
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for OLDvwContestantDefault.xaml
+''' </summary>
+Public Class OLDvwContestantDefault
+
+End Class

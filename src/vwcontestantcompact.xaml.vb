@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for vwContestantCompact.xaml
+''' </summary>
+Public Class vwContestantCompact
+
+End Class

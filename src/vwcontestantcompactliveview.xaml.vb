@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for vwContestantCompactLiveView.xaml
+''' </summary>
+Public Class vwContestantCompactLiveView
+
+End Class

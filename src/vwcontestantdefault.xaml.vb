@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for vwContestantDefault.xaml
+''' </summary>
+Public Class vwContestantDefault
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for vwContestantTwoRow.xaml
+''' </summary>
+Public Class vwContestantTwoRow
+
+End Class

@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for vwContestantTwoRowSpeaker.xaml
+''' </summary>
+Public Class vwContestantTwoRowSpeaker
+
+End Class
