@@ -30,7 +30,7 @@ Public Class RaceProgressionObject
         Dim Gp As New RaceProgressionObject
         Gp.Distance = Me.Distance
         Gp.Clock = Me.Clock
-        For Each Val In Me.Raceprogression
+        For Each Val As KeyPairObject In Me.Raceprogression
             Gp.Raceprogression.Add(New KeyPairObject(Val.KeyName, Val.KeyValue))
         Next
         Return Gp
@@ -40,7 +40,7 @@ Public Class RaceProgressionObject
         Me.Clock = cs.Clock
         SyncLock Raceprogression
             Raceprogression.Clear()
-            For Each Val In cs.Raceprogression
+            For Each Val As KeyPairObject In cs.Raceprogression
                 Raceprogression.Add(New KeyPairObject(Val.KeyName, Val.KeyValue))
             Next
         End SyncLock
@@ -50,4 +50,28 @@ Public Class RaceProgressionObject
     Public Sub New()
         Raceprogression = New List(Of KeyPairObject)
     End Sub
+End Class
+
+''' <summary>
+''' One checkpoint passing of a contestant in the live stream.
+''' </summary>
+<DataContract>
+Public Class CheckpointObject
+    <DataMember>
+    Public Property CheckpointName As String
+    <DataMember>
+    Public Property CheckpointResult As String
+    <DataMember>
+    Public Property LapTimeString As String
+
+    Public Function Clone() As CheckpointObject
+        Return New CheckpointObject With {.CheckpointName = CheckpointName, .CheckpointResult = CheckpointResult, .LapTimeString = LapTimeString}
+    End Function
+End Class
+
+<DataContract>
+Public Class BroadcastMessageObject
+End Class
+
+Public Class ColorInfo
 End Class

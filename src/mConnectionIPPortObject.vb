@@ -186,7 +186,7 @@ Public Class mConnectionIPPortObject
                 Case "MESSAGE"
                     Dim sOut As String = ""
                     Dim IcA As Integer = 0
-                    For Each Val In sArray
+                    For Each Val As String In sArray
                         If IcA > 0 Then
                             If IcA > 1 Then
                                 sOut &= "=" & Val

@@ -13,6 +13,17 @@ Partial Public Class mPanelResults
     Inherits panelMasterObject
 
     ''' <summary>
+    ''' Background stretch modes, with the values of System.Windows.Media.Stretch; they double as
+    ''' the indexes of ImageStrechList.
+    ''' </summary>
+    Public Enum ImageStretch
+        None = 0
+        Fill = 1
+        Uniform = 2
+        UniformToFill = 3
+    End Enum
+
+    ''' <summary>
     ''' Distance, category and affiliation are passed to the results service. Category and
     ''' affiliation are trimmed first, and all three also build ListHeader.
     ''' </summary>

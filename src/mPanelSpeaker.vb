@@ -334,9 +334,9 @@ Partial Public Class mPanelSpeaker
                 ' Local events filter the parent's shared LocalContestants. Otherwise the list
                 ' fetched by DoCheck for this panel is used.
                 If MyParent.isLocalEvent Then
-                    SearchResult = MyParent.LocalContestants.Where(sSearch, lValues.ToArray()).OrderBy(sSort)
+                    SearchResult = MyParent.LocalContestants.AsQueryable.Where(sSearch, lValues.ToArray()).OrderBy(sSort)
                 Else
-                    SearchResult = Contestants.Where(sSearch, lValues.ToArray()).OrderBy(sSort)
+                    SearchResult = Contestants.AsQueryable.Where(sSearch, lValues.ToArray()).OrderBy(sSort)
                 End If
 
                 Dim iPlace As Integer

@@ -240,7 +240,7 @@ Partial Public Class vmSettings
         If FoundToRemove Then
             Me.ActiveHosts.RemoveAt(ToRemoveItem)
             If FoundEmptyIP Then
-                Me.MyParent.pelviRiaConnection.ActiveIPObject = Nothing
+                Me.MyParent.iPicoConnection.ActiveIPObject = Nothing
             End If
         End If
 

@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for frmPanelSpeaker.xaml
+''' </summary>
+Public Class frmPanelSpeaker
+
+End Class

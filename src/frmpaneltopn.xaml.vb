@@ -1,0 +1,6 @@
+''' <summary>
+''' Interaction logic for frmPanelTopN.xaml
+''' </summary>
+Public Class frmPanelTopN
+
+End Class
