@@ -67,15 +67,28 @@ Public Class mConnectionIPPortObject
 
     Private Sub ClearData()
         MyParent.LocalContestants.Clear()
+        MyParent.LocalContestantsIndex.Clear()
     End Sub
 
 
     Private Sub SetScrollMessage(sIn As String)
-
+        MyParent.LogIt(sIn)
     End Sub
 
+    ''' <summary>
+    ''' Fetches the bib's row for the selected event from the results service and merges it into
+    ''' LocalContestants, found through LocalContestantsIndex, or adds it.
+    ''' </summary>
     Private Sub UpdateContestantFromBib(iBib As Integer)
-
+        Dim WebClient As New wsResults.MyResultWebserviceClient
+        Dim oCont As New mContestantObject(MyParent, Nothing, WebClient.GetResultsBib(MyParent.SelectedEventID, iBib))
+        WebClient.Close()
+        If MyParent.LocalContestantsIndex.ContainsKey(iBib) Then
+            MyParent.LocalContestants(MyParent.LocalContestantsIndex(iBib)).Merge(oCont)
+        Else
+            MyParent.LocalContestantsIndex(iBib) = MyParent.LocalContestants.Count
+            MyParent.LocalContestants.Add(oCont)
+        End If
     End Sub
 
 
@@ -83,7 +96,7 @@ Public Class mConnectionIPPortObject
         FLAG_ISLOADING = True
         ClearData()
 
- 
+        FLAG_ISLOADING = False
 
     End Sub
 
