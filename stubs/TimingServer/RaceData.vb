@@ -67,9 +67,9 @@ Public Class ContestantRow
     <DataMember> Public Property ContestantState As String
     <DataMember> Public Property TotalDistance As Integer
     <DataMember> Public Property TotalDistanceString As String
-    <JsonIgnore> Public Property GunSeconds As Integer = Integer.MaxValue
-    <JsonIgnore> Public Property MatSeconds As Integer = Integer.MaxValue
-    <JsonIgnore> Public Property LastSeconds As Integer
+    Public Property GunSeconds As Integer = Integer.MaxValue
+    Public Property MatSeconds As Integer = Integer.MaxValue
+    Public Property LastSeconds As Integer
 End Class
 
 <DataContract(Name:="CheckpointObject", [Namespace]:=Ns)>
