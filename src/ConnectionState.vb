@@ -122,15 +122,17 @@ Partial Public Class mConnectionIPAdresses
 
     Public Sub SetAsActive()
         ' Any address marked Connected on any active host is demoted to Available first, so only
-        ' this address ends up Connected.
+        ' this address ends up Connected and marked as the current one.
         For Each dHost In MyParent.MyParent.MySettings.ActiveHosts
             For Each dIP In dHost.IPs
                 If dIP.ConnectionState = ConnectionStateEnum.Connected Then
                     dIP.ConnectionState = ConnectionStateEnum.Available
                 End If
+                dIP.isCurrentActiveIP = False
             Next
         Next
         ConnectionState = ConnectionStateEnum.Connected
+        isCurrentActiveIP = True
         MyParent.MyParent.SetLocalConnection(Me)
     End Sub
     Private Sub SetWebserviceUpState(ByVal csState As ConnectionStateEnum)

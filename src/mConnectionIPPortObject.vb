@@ -76,15 +76,15 @@ Public Class mConnectionIPPortObject
     End Sub
 
     ''' <summary>
-    ''' Fetches the bib's row for the selected event from the results service and merges it into
-    ''' LocalContestants, found through LocalContestantsIndex, or adds it.
+    ''' Fetches the bib's row for the selected event from the results service and puts it in the
+    ''' old row's place in LocalContestants, found through LocalContestantsIndex, or adds it.
     ''' </summary>
     Private Sub UpdateContestantFromBib(iBib As Integer)
         Dim WebClient As New wsResults.MyResultWebserviceClient
         Dim oCont As New mContestantObject(MyParent, Nothing, WebClient.GetResultsBib(MyParent.SelectedEventID, iBib))
         WebClient.Close()
         If MyParent.LocalContestantsIndex.ContainsKey(iBib) Then
-            MyParent.LocalContestants(MyParent.LocalContestantsIndex(iBib)).Merge(oCont)
+            MyParent.LocalContestants(MyParent.LocalContestantsIndex(iBib)) = oCont
         Else
             MyParent.LocalContestantsIndex(iBib) = MyParent.LocalContestants.Count
             MyParent.LocalContestants.Add(oCont)
@@ -92,10 +92,38 @@ Public Class mConnectionIPPortObject
     End Sub
 
 
+    ''' <summary>
+    ''' Loads the local event (-99) as Go Next loads an online one: its distances, categories and
+    ''' affiliations into the parent's lists, and the rows of each distance into LocalContestants.
+    ''' </summary>
     Private Sub RefreshData()
         FLAG_ISLOADING = True
         ClearData()
-
+        Try
+            Dim WebClient As New wsResults.MyResultWebserviceClient
+            Dim results As wsResults.mEventMeta = WebClient.GetEventMeta(-99)
+            MyParent.ListDistances.Clear()
+            MyParent.ListCategories.Clear()
+            MyParent.ListAffiliations.Clear()
+            For Each Dist As String In results.Distances
+                MyParent.ListDistances.Add(Dist)
+            Next
+            For Each Cat As String In results.Categories
+                MyParent.ListCategories.Add(Cat)
+            Next
+            For Each Aff As String In results.Affiliations
+                MyParent.ListAffiliations.Add(Aff)
+            Next
+            For Each Dist As String In results.Distances
+                For Each cs In WebClient.GetResults(-99, wsResults.ResultSortType.OnGunResult, Dist, "All", "All")
+                    MyParent.LocalContestantsIndex(cs.BibNumber) = MyParent.LocalContestants.Count
+                    MyParent.LocalContestants.Add(New mContestantObject(MyParent, Nothing, cs))
+                Next
+            Next
+            WebClient.Close()
+        Catch ex As Exception
+            MyParent.LogIt("mConnectionIPPortObject:RefreshData: Unable to load the local event." & vbCrLf & ex.Message)
+        End Try
         FLAG_ISLOADING = False
 
     End Sub

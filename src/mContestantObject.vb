@@ -724,6 +724,7 @@ Public Class mContestantObject
     Me._GunResult = cs.GunResult
     Me._LastCheckpointName = cs.LastCheckpointName
     Me._LastCheckpointTime = cs.LastCheckpointTime
+    Me._LastCheckpointIndex = cs.LastCheckpointIndex
     Me._LastName = cs.LastName
     Me._MatResult = cs.MatResult
     Me._MiddleName = cs.MiddelName

@@ -1615,7 +1615,10 @@ Public Class vmRemoteDisplay
         Clocks.Add(New KeyPairObject(CType("iPico Controlled", String), 0))
 
         MySettings = New vmSettings(Me)
-
+        ' The probes read MySettings, so the saved hosts are tested only once it is set.
+        For Each oHost In MySettings.ActiveHosts
+            oHost.CheckIPs()
+        Next
 
         SelectedPanel = New panelSelectEvent(Me)
 

@@ -188,8 +188,6 @@ Partial Public Class vmSettings
                                             mNewHost.IPs.Add(mConnection)
                                         Next
 
-                                        mNewHost.CheckIPs()
-
                                         Me.ActiveHosts.Insert(0, mNewHost)
                                     End If
 

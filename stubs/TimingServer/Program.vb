@@ -2,7 +2,8 @@
 ' to and computes all it sends from race.json and the clock:
 '   - the live stream (TCP, one JSON message a line) on --stream-port (Settings.txt's LivestreamPort),
 '   - the results web service (SOAP over HTTP, basicHttpBinding) at --service-url (app.config's endpoint),
-'   - the local timing server's UDP announcements, sent to --udp-target (the program listens on 9091).
+'   - the local timing server's UDP announcements, sent to --udp-target (the program listens on 9091),
+'     and its own live stream on --local-address at the same port: the file's first event as -99.
 Imports System.Runtime.Serialization
 Imports System.Xml
 Imports System.Xml.Linq
@@ -11,7 +12,10 @@ Imports Newtonsoft.Json
 Module Program
     Private MyRace As Race
     Private ReadOnly Clients As New List(Of TcpClient)
+    Private ReadOnly LocalClients As New List(Of TcpClient)
     Private StreamListener As TcpListener
+    Private LocalListener As TcpListener
+    Private LocalAddress As String = "127.0.0.2"
     Private Udp As New UdpClient
     Private UdpHost As String = "localhost"
     Private UdpPort As Integer = 9091
@@ -26,6 +30,7 @@ Module Program
                 Case "--data" : sData = args(i + 1)
                 Case "--stream-port" : iStreamPort = CInt(args(i + 1))
                 Case "--service-url" : sServiceUrl = args(i + 1)
+                Case "--local-address" : LocalAddress = args(i + 1)
                 Case "--udp-target"
                     UdpHost = args(i + 1).Split(":"c)(0)
                     UdpPort = CInt(args(i + 1).Split(":"c)(1))
@@ -35,15 +40,18 @@ Module Program
 
         StreamListener = New TcpListener(IPAddress.Loopback, iStreamPort)
         StreamListener.Start()
+        LocalListener = New TcpListener(IPAddress.Parse(LocalAddress), iStreamPort)
+        LocalListener.Start()
         Dim oService As New HttpListener
         Dim oUri As New Uri(sServiceUrl)
         oService.Prefixes.Add(oUri.Scheme & "://" & oUri.Host & ":" & oUri.Port & "/")
         oService.Start()
-        Console.WriteLine("Live stream on port " & iStreamPort & ", results service at " & sServiceUrl & ", UDP to " & UdpHost & ":" & UdpPort)
+        Console.WriteLine("Live stream on port " & iStreamPort & " (local timing server on " & LocalAddress & "), results service at " & sServiceUrl & ", UDP to " & UdpHost & ":" & UdpPort)
 
-        StartThread(AddressOf AcceptStreamClients)
+        StartThread(Sub() AcceptStreamClients(StreamListener, Clients, False))
+        StartThread(Sub() AcceptStreamClients(LocalListener, LocalClients, True))
         StartThread(Sub() ServeResults(oService))
-        Announce("SERVERIP=" & CType(StreamListener.LocalEndpoint, IPEndPoint).Address.ToString & "=" & HostName)
+        Announce("SERVERIP=" & LocalAddress & "=" & HostName)
         Tick()
     End Sub
 
@@ -58,20 +66,22 @@ Module Program
     End Sub
 
 #Region "Live stream"
-    Private Sub AcceptStreamClients()
+    ''' <summary>The local stream (bLocal) carries only the file's first event, as -99.</summary>
+    Private Sub AcceptStreamClients(oListener As TcpListener, lClients As List(Of TcpClient), bLocal As Boolean)
         Do
-            Dim oClient = StreamListener.AcceptTcpClient()
-            Console.WriteLine("Stream client connected.")
-            SyncLock Clients
-                Clients.Add(oClient)
+            Dim oClient = oListener.AcceptTcpClient()
+            Console.WriteLine("Stream client connected to " & oListener.LocalEndpoint.ToString & ".")
+            SyncLock lClients
+                lClients.Add(oClient)
             End SyncLock
-            Send(BroadcastLine(Date.Now), oClient)
+            Send(BroadcastLine(Date.Now, bLocal), oClient)
         Loop
     End Sub
 
     ''' <summary>
     ''' Once a second: contestant updates for the passings that fell due, a broadcast every five
     ''' seconds and a keep-alive line otherwise; the SERVERIP announcement every thirty seconds.
+    ''' The first event's updates also go to the local stream as -99, each announced by UPDATE.
     ''' </summary>
     Private Sub Tick()
         Dim dLast = MyRace.StartedAt
@@ -82,19 +92,24 @@ Module Program
             For Each evt In MyRace.Data.Events
                 Dim lDue = MyRace.Rows(evt, dNow).Where(Function(r) PassedBetween(evt, r.BibNumber, dLast, dNow)).ToList()
                 If lDue.Count > 0 Then
-                    SendAll(JsonConvert.SerializeObject(New ContestantUpdateMessage With {.ContestantUpdates = lDue, .EventID = evt.EventID, .EventGUID = evt.EventGUID}))
-                    For Each r In lDue
-                        Announce("UPDATE=" & r.BibNumber & "=" & HostName)
-                    Next
+                    SendAll(JsonConvert.SerializeObject(New ContestantUpdateMessage With {.ContestantUpdates = lDue, .EventID = evt.EventID, .EventGUID = evt.EventGUID}), Clients)
+                    If evt Is MyRace.Data.Events(0) Then
+                        SendAll(JsonConvert.SerializeObject(New ContestantUpdateMessage With {.ContestantUpdates = lDue, .EventID = -99, .EventGUID = evt.EventGUID}), LocalClients)
+                        For Each r In lDue
+                            Announce("UPDATE=" & r.BibNumber & "=" & HostName)
+                        Next
+                    End If
                 End If
             Next
             iTick += 1
-            If iTick Mod 5 = 0 Then
-                SendAll(BroadcastLine(dNow))
-            Else
-                SendAll(JsonConvert.SerializeObject(New With {.Timestamp = dNow.ToString("o")}))
-            End If
-            If iTick Mod 30 = 0 Then Announce("SERVERIP=" & CType(StreamListener.LocalEndpoint, IPEndPoint).Address.ToString & "=" & HostName)
+            For Each bLocal In {False, True}
+                If iTick Mod 5 = 0 Then
+                    SendAll(BroadcastLine(dNow, bLocal), If(bLocal, LocalClients, Clients))
+                Else
+                    SendAll(JsonConvert.SerializeObject(New With {.Timestamp = dNow.ToString("o")}), If(bLocal, LocalClients, Clients))
+                End If
+            Next
+            If iTick Mod 30 = 0 Then Announce("SERVERIP=" & LocalAddress & "=" & HostName)
             dLast = dNow
         Loop
     End Sub
@@ -106,10 +121,10 @@ Module Program
         Return c.Passings.Any(Function(p) p.Seconds > dFromS AndAlso p.Seconds <= dToS)
     End Function
 
-    Private Function BroadcastLine(dNow As Date) As String
+    Private Function BroadcastLine(dNow As Date, bLocal As Boolean) As String
         Dim oMsg As New BroadcastMessage
-        For Each evt In MyRace.Data.Events
-            Dim oEvt As New StreamEvent With {.EventID = evt.EventID, .EventName = evt.EventName, .EventGUID = evt.EventGUID, .EventDateLong = MyRace.StartedAt.Date.Ticks}
+        For Each evt In If(bLocal, MyRace.Data.Events.Take(1), MyRace.Data.Events)
+            Dim oEvt As New StreamEvent With {.EventID = If(bLocal, -99, evt.EventID), .EventName = evt.EventName, .EventGUID = evt.EventGUID, .EventDateLong = MyRace.StartedAt.Date.Ticks}
             For Each d In evt.Distances
                 ' A distance's clock is its gun time in UTC ticks, 0 until the gun has gone.
                 Dim lClock = If(MyRace.Elapsed(evt, d.Name, dNow) >= 0, MyRace.GunTime(evt, d.Name).ToUniversalTime.Ticks, 0)
@@ -121,10 +136,10 @@ Module Program
         Return JsonConvert.SerializeObject(oMsg)
     End Function
 
-    Private Sub SendAll(sLine As String)
-        SyncLock Clients
-            For Each oClient In Clients.ToList()
-                If Not Send(sLine, oClient) Then Clients.Remove(oClient)
+    Private Sub SendAll(sLine As String, lClients As List(Of TcpClient))
+        SyncLock lClients
+            For Each oClient In lClients.ToList()
+                If Not Send(sLine, oClient) Then lClients.Remove(oClient)
             Next
         End SyncLock
     End Sub

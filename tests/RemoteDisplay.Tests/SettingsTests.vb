@@ -26,7 +26,7 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Public Sub SaveSettingsWritesManualHostsAsTheActiveHostsLine()
+    Public Sub ManualHostsAreSavedAsTheActiveHostsLineAndListedAgainOnLoad()
         Dim settings = LoadFrom("LivestreamPort,11111")
         For Each host In {"Finish line", "Announced"}
             Dim oHost As New mConnectionHostObject(Nothing) With {.HostName = host, .isManualHost = (host = "Finish line")}
@@ -38,5 +38,11 @@ Public Class SettingsTests
         settings.SaveSettings()
         Assert.Contains("ActiveHosts,Finish line;timing-a;timing-b", File.ReadAllLines(SettingsFile))
         Assert.DoesNotContain("Announced", File.ReadAllText(SettingsFile))
+
+        Dim reloaded = New vmSettings(Nothing)
+        Dim saved = Assert.Single(reloaded.ActiveHosts)
+        Assert.Equal("Finish line", saved.HostName)
+        Assert.True(saved.isManualHost)
+        Assert.Equal({"timing-a", "timing-b"}, saved.IPs.Select(Function(ip) ip.IPAddress))
     End Sub
 End Class
