@@ -397,10 +397,10 @@ Partial Public Class mPanelResults
             If SelectedContestant Is Nothing Then
                 SelectedContestantIndex = 0
             Else
-                ' The highlight wraps from the last row back to the first. Selecting happens
-                ' before any reload, so on a reload tick the highlighted row is from the list
-                ' being replaced.
-                If SelectedContestantIndex = Contestants.Count - 1 Then
+                ' The highlight wraps from the last row back to the first, also when a reload
+                ' made the list shorter than the index. Selecting happens before any reload, so on
+                ' a reload tick the highlighted row is from the list being replaced.
+                If SelectedContestantIndex >= Contestants.Count - 1 Then
                     SelectedContestantIndex = 0
                 Else
                     SelectedContestantIndex += 1

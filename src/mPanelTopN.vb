@@ -322,8 +322,9 @@ Partial Public Class mPanelTopN
             OnPropertyChanged("bAll")
 
             ' Turning bAll on replaces the selection with every category of the parent. Turning it
-            ' off leaves the list as it is.
-            If _bAll Then
+            ' off leaves the list as it is. While Json.NET fills the panel there is no parent yet,
+            ' and the saved selection stands.
+            If _bAll AndAlso MyParent IsNot Nothing Then
                 SelectedCategories.Clear()
                 For Each I In MyParent.ListCategories
                     SelectedCategories.Add(I)

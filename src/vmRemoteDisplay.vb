@@ -1011,14 +1011,15 @@ Public Class vmRemoteDisplay
 #Region "Methods"
     ''' <summary>
     ''' In local mode the iPico listener is restarted. Otherwise the stream is rebuilt only when the
-    ''' socket is not connected, so an open connection is left alone.
+    ''' socket is not connected (or there is none after a failed connect), so an open connection is
+    ''' left alone.
     ''' </summary>
     Public Sub ResetConnection()
         ' Resets the connections and reset the UI if neccecary
         If isLocalEvent Then
             iPicoConnection.StartListening()
         Else
-            If Not MyTCPClient.Client.Connected Then
+            If MyTCPClient.Client Is Nothing OrElse Not MyTCPClient.Client.Connected Then
                 SetupLiveStream()
             End If
         End If

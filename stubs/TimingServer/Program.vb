@@ -182,7 +182,8 @@ Module Program
 
     ''' <summary>
     ''' The operations the program calls. Distance, Category and Affiliation filter the rows unless
-    ''' they are empty or "All"; places are positions in the filtered, sorted list.
+    ''' they are empty or "All", the program's no-filter value that the event meta lists first among
+    ''' categories and affiliations; places are positions in the filtered, sorted list.
     ''' </summary>
     Private Function Answer(sOperation As String, Arg As Func(Of String, String)) As Object
         Dim evt = MyRace.FindEvent(CInt(Arg("EventID")))
@@ -194,8 +195,8 @@ Module Program
                 Return New EventMetaRow With {
                     .EventID = CInt(Arg("EventID")),
                     .Distances = lRows.Select(Function(r) r.Distance).Distinct().ToArray(),
-                    .Categories = lRows.Select(Function(r) r.Category).Distinct().ToArray(),
-                    .Affiliations = lRows.Select(Function(r) r.Affiliation).Distinct().ToArray()}
+                    .Categories = {"All"}.Concat(lRows.Select(Function(r) r.Category).Distinct()).ToArray(),
+                    .Affiliations = {"All"}.Concat(lRows.Select(Function(r) r.Affiliation).Distinct()).ToArray()}
             Case "GetResultsBib"
                 Return lRows.FirstOrDefault(Function(r) r.BibNumber = CInt(Arg("iBib")))
             Case "GetResults"
