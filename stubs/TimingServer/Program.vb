@@ -93,7 +93,7 @@ Module Program
                 Dim lDue = MyRace.Rows(evt, dNow).Where(Function(r) PassedBetween(evt, r.BibNumber, dLast, dNow)).ToList()
                 If lDue.Count > 0 Then
                     SendAll(JsonConvert.SerializeObject(New ContestantUpdateMessage With {.ContestantUpdates = lDue, .EventID = evt.EventID, .EventGUID = evt.EventGUID}), Clients)
-                    If evt Is MyRace.Data.Events(0) Then
+                    If evt Is MyRace.FindEvent(-99) Then
                         SendAll(JsonConvert.SerializeObject(New ContestantUpdateMessage With {.ContestantUpdates = lDue, .EventID = -99, .EventGUID = evt.EventGUID}), LocalClients)
                         For Each r In lDue
                             Announce("UPDATE=" & r.BibNumber & "=" & HostName)
@@ -123,7 +123,7 @@ Module Program
 
     Private Function BroadcastLine(dNow As Date, bLocal As Boolean) As String
         Dim oMsg As New BroadcastMessage
-        For Each evt In If(bLocal, MyRace.Data.Events.Take(1), MyRace.Data.Events)
+        For Each evt In If(bLocal, {MyRace.FindEvent(-99)}, MyRace.Data.Events.ToArray())
             Dim oEvt As New StreamEvent With {.EventID = If(bLocal, -99, evt.EventID), .EventName = evt.EventName, .EventGUID = evt.EventGUID, .EventDateLong = MyRace.StartedAt.Date.Ticks}
             For Each d In evt.Distances
                 ' A distance's clock is its gun time in UTC ticks, 0 until the gun has gone.
