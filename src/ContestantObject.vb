@@ -86,7 +86,6 @@ Public Class ContestantObject
         Next
 
         'Every thing came OK, add it
-        Checkpoints = cs.Checkpoints
         PhoneNo = cs.PhoneNo
         Email = cs.Email
         LastCheckpointName = cs.LastCheckpointName

@@ -30,6 +30,7 @@ Public Class TCPDataReader
 
     Private MyStream As Stream
     Private ParseBuffer As String = ""
+    Private Utf8Decoder As Decoder
 
     Private tmrReconnect As Threading.Timer
     Private TimerDelegate As System.Threading.TimerCallback
@@ -108,10 +109,11 @@ Public Class TCPDataReader
     ''' </summary>
     Sub Disconnect()
 
-        ' This stops the worker loop. Disconnect does not stop a timer that is already scheduled.
+        ' This stops the worker loop and any reconnect, scheduled or still to come.
         ClosingDown = True
 
         Try
+            tmrReconnect.Dispose()
             tmrReconnect = Nothing
         Catch ex As Exception
 
@@ -138,6 +140,8 @@ Public Class TCPDataReader
     End Sub
 
     Private Sub Resetconnection()
+        ' After Disconnect a failing read or connect must not bring the connection back.
+        If ClosingDown Then Exit Sub
 
         RaiseEvent OnError("TCPDataReader.JSON Reader :: Connection dropped, retrying in 1 second...", "")
 
@@ -159,6 +163,7 @@ Public Class TCPDataReader
 
         End Try
         Try
+            Client.Close()
             Client = Nothing
         Catch ex As Exception
 
@@ -182,6 +187,7 @@ Public Class TCPDataReader
 
         Try
             MyStream = Client.GetStream()
+            Utf8Decoder = Encoding.UTF8.GetDecoder()
 
             ' VB array bounds are inclusive, so this buffer holds DATA_BUFFER_SIZE + 1 bytes
             ' (10241). The same array is passed as the async state, so every later read reuses it.
@@ -220,7 +226,10 @@ Public Class TCPDataReader
 
             Dim DataLine As String
 
-            DataLine = Encoding.UTF8.GetString(DataBuffer, 0, bytesRead)
+            ' The decoder keeps the first bytes of a character that the next read completes.
+            Dim DataChars(Utf8Decoder.GetCharCount(DataBuffer, 0, bytesRead) - 1) As Char
+            Utf8Decoder.GetChars(DataBuffer, 0, bytesRead, DataChars, 0)
+            DataLine = New String(DataChars)
             IncommingBuffer.Add(DataLine)
 
             RaiseEvent DumpData(Format(Now.ToUniversalTime, "dd-MM-yy HH:mm:ss.fff") + " OUT:" & lMsgNr & vbCrLf)
@@ -330,10 +339,13 @@ Public Class TCPDataReader
                                 End If
                             Else
                                 ' A line without an update header counts as a keep-alive only if
-                                ' it carries a Timestamp field. Anything else is reported as
-                                ' malformed.
+                                ' it carries a Timestamp field. The last piece, not yet ended by a
+                                ' line feed, is kept for the next chunk to complete. Anything else
+                                ' is reported as malformed.
                                 If sLine.Contains("{""Timestamp"":") Then
                                     RaiseEvent OnReceiveKeepAlive()
+                                ElseIf sLine Is LineList(LineList.Count - 1) Then
+                                    ParseBuffer = sLine
                                 Else
                                     RaiseEvent OnError("TCPDataReader.threadProcWorkLoad :: Malformed package discovered (no header).", "[" + sLine + "]")
                                 End If

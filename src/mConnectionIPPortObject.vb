@@ -215,7 +215,7 @@ Public Class mConnectionIPPortObject
                     Try
                         If FLAG_ISLOADING = False Then
                             MergeHost(sHostName, sArray(1))
-                            If ActiveIPObject IsNot Nothing Then
+                            If ActiveIPObject Is Nothing Then
                                 ShouldWeConnect()
                             End If
 
@@ -254,7 +254,7 @@ Public Class mConnectionIPPortObject
         Dim FndHost As Boolean = False
         For Each HostItem In MyParent.MySettings.ActiveHosts
             For Each iPadres In HostItem.IPs
-                If sIPS.Contains(iPadres.IPAddress) Then
+                If sIPS.Split(";"c).Select(Function(sIP) Trim(sIP)).Contains(iPadres.IPAddress) Then
                     If HostItem.HostName <> sHostName Then
                         HostItem.HostName = sHostName
                         MyParent.MySettings.SaveSettings()

@@ -333,8 +333,8 @@ Public Class mContestantObject
     No.FirstName = Me.FirstName
     No.FullName = Me.FullName
     No.GunResult = Me.GunResult
-    No.LastCheckpointName = Me.LastCheckpointName
-    No.LastCheckpointTime = Me.LastCheckpointTime
+    No.LastCheckpointName = Me._LastCheckpointName
+    No.LastCheckpointTime = Me._LastCheckpointTime
     No.LastName = Me.LastName
     No.MatResult = Me.MatResult
     No.MiddleName = Me.MiddleName
@@ -388,8 +388,8 @@ Public Class mContestantObject
     ' ContestantState is set after the checkpoint name and time, so its notifications refresh
     ' them with their final values.
     Me.LastCheckpointIndex = cs.LastCheckpointIndex
-    Me.LastCheckpointName = cs.LastCheckpointName
-    Me.LastCheckpointTime = cs.LastCheckpointTime
+    Me.LastCheckpointName = cs._LastCheckpointName
+    Me.LastCheckpointTime = cs._LastCheckpointTime
     Me.ContestantState = cs.ContestantState
     Me.TotalDistanceString = cs.TotalDistanceString
 
@@ -431,13 +431,16 @@ Public Class mContestantObject
         Me.IsNetto = False
       End If
     End If
-    ' The list is rebuilt rather than merged by position, so its count always follows cs.
+    ' The list is rebuilt rather than merged by position, so its count always follows cs, and
+    ' is empty when cs has no list.
     Me.Checkpoints.Clear()
 
-    For Each o0 In cs.Checkpoints
-      Dim No As New mCheckpointObject(o0)
-      Me.Checkpoints.Add(No)
-    Next
+    If cs.Checkpoints IsNot Nothing Then
+      For Each o0 In cs.Checkpoints
+        Dim No As New mCheckpointObject(o0)
+        Me.Checkpoints.Add(No)
+      Next
+    End If
     Me.LastCheckpointIndex = cs.LastCheckpointIndex
     Me.LastCheckpointName = cs.LastCheckpointName
     Me.LastCheckpointTime = cs.LastCheckpointTime
@@ -744,7 +747,8 @@ Public Class mContestantObject
     Me._BibNumber = cs.BibNumber
     Me._Affiliation = cs.Affiliation
     Me._Category = cs.Category
-    Me._ContestantState = cs.ContestantState
+    ' The state text is matched exactly, and anything unknown means Normal.
+    [Enum].TryParse(cs.ContestantState, Me._ContestantState)
     Me._Distance = cs.Distance
     Me._FirstName = cs.FirstName
     Me._FullName = cs.FullName

@@ -76,7 +76,7 @@ Public Class mEventObject
         ' The name must match one of these case labels; any other name, or none set, leaves the
         ' object unchanged.
         Select Case Selectedproperty
-            Case "Eventname"
+            Case "EventName"
                 EventName = value
 
             Case "EventID"

@@ -1359,9 +1359,9 @@ Public Class vmRemoteDisplay
         ' If we are online, we use only updates of selected event.
         If Not UpdatePack Is Nothing Then
             ' Updates pass when they belong to the selected event, or when they carry -99, which
-            ' is the EventID SetLocalConnection gives the local event. SelectedEvent is read here,
-            ' so it must be set before contestant updates arrive.
-            If UpdatePack.EventID = SelectedEvent.EventID Or UpdatePack.EventID = -99 Then
+            ' is the EventID SetLocalConnection gives the local event. Before an event is
+            ' selected only the local event's updates pass.
+            If (SelectedEvent IsNot Nothing AndAlso UpdatePack.EventID = SelectedEvent.EventID) Or UpdatePack.EventID = -99 Then
                 If Not UpdatePack.ContestantUpdates Is Nothing AndAlso UpdatePack.ContestantUpdates.Count > 0 Then
                     For Each cont In UpdatePack.ContestantUpdates
                         Dim oNewCont As New mContestantObject(Me, cont)

@@ -69,6 +69,11 @@ Partial Public Class vmSettings
     End Property
 
     Private _LivestreamIP As String = "results.livestream.example"
+    ''' <summary>
+    ''' The address Settings.txt keeps. Local mode points LivestreamIP at the local timing server
+    ''' for the session only.
+    ''' </summary>
+    Private _SavedLivestreamIP As String = _LivestreamIP
     Public Property LivestreamIP As String
         Get
             Return Me._LivestreamIP
@@ -95,6 +100,7 @@ Partial Public Class vmSettings
         Dim MyTextLine As String = "'Settings files, make sure you know what you are doing!" & vbCrLf
 
         MyTextLine = MyTextLine & "PreParseCategory," & Me.PreParseCategory.ToString & vbCrLf
+        MyTextLine = MyTextLine & "LivestreamIP," & Me._SavedLivestreamIP & vbCrLf
         MyTextLine = MyTextLine & "LivestreamPort," & Me.LivestreamPort.ToString & vbCrLf
 
         Dim sWorkLine As String = ""
@@ -154,6 +160,7 @@ Partial Public Class vmSettings
 
                             Case "LivestreamIP"
                                 Me._LivestreamIP = Trim(MyWorkArray(1))
+                                Me._SavedLivestreamIP = Me._LivestreamIP
                                 Me.OnPropertyChanged("LivestreamIP")
 
                             Case "LivestreamPort"

@@ -37,15 +37,17 @@ Public Class LiveStreamTests
         peer.GetStream().Write(bytes, 0, bytes.Length)
     End Sub
 
-    <Fact>
-    Public Sub BroadcastSplitOverTwoWritesRaisesOnReceiveBroadcast()
+    <Theory>
+    <InlineData(60)>
+    <InlineData(5)>
+    Public Sub BroadcastSplitOverTwoWritesRaisesOnReceiveBroadcast(cut As Integer)
         WithReader(Sub(reader, listener, connect)
                        Dim received As New BlockingCollection(Of StreamUpdateObject)
                        AddHandler reader.OnReceiveBroadcast, Sub(pack) received.Add(pack)
                        Using peer = connect()
-                           Send(peer, BroadcastLine.Substring(0, 60))
+                           Send(peer, BroadcastLine.Substring(0, cut))
                            Thread.Sleep(800)
-                           Send(peer, BroadcastLine.Substring(60) & vbLf)
+                           Send(peer, BroadcastLine.Substring(cut) & vbLf)
                            Dim pack As StreamUpdateObject = Nothing
                            Assert.True(received.TryTake(pack, 10000))
                            Dim evt = Assert.Single(pack.CurrentEvents)
@@ -102,6 +104,17 @@ Public Class LiveStreamTests
                        Dim again = listener.AcceptTcpClientAsync()
                        Assert.True(again.Wait(15000))
                        again.Result.Close()
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ReaderStaysDisconnectedAfterDisconnectDuringARead()
+        WithReader(Sub(reader, listener, connect)
+                       Using peer = connect()
+                           reader.Disconnect()
+                           Dim again = listener.AcceptTcpClientAsync()
+                           Assert.False(again.Wait(3000))
+                       End Using
                    End Sub)
     End Sub
 End Class

@@ -42,6 +42,35 @@ Public Class RulesTests
     End Sub
 
     <Fact>
+    Public Sub MergedContestantGetsItsOwnCheckpoints()
+        Dim source As New ContestantObject With {.ContestantState = "Normal"}
+        source.Checkpoints.Add(New CheckpointObject With {.CheckpointName = "5km", .CheckpointResult = "0:20:00"})
+        Dim target As New ContestantObject
+        target.Merge(source)
+        source.Checkpoints(0).CheckpointName = "10km"
+        source.Checkpoints.Clear()
+        Assert.Equal("5km", Assert.Single(target.Checkpoints).CheckpointName)
+    End Sub
+
+    <Fact>
+    Public Sub RowsBuildFromServiceStateTextAndFromUpdatesWithoutCheckpoints()
+        Dim fromService As New mContestantObject(Nothing, New wsResults.ContestantObject With {.ContestantState = "DNF", .Checkpoints = {}})
+        Assert.Equal(ContestantState.DNF, fromService.ContestantState)
+
+        Dim fromStream As New mContestantObject(Nothing, New ContestantObject With {.ContestantState = "Normal", .Checkpoints = Nothing, .LastCheckpointName = "5km"})
+        Assert.Empty(fromStream.Checkpoints)
+        Assert.Equal("5km", fromStream.LastCheckpointName)
+    End Sub
+
+    <Fact>
+    Public Sub EventNameIsFilledByItsPropertyName()
+        Dim evt As New mEventObject
+        evt.SetCurrentProperty("EventName")
+        evt.FillCurrentProperty("City Run")
+        Assert.Equal("City Run", evt.EventName)
+    End Sub
+
+    <Fact>
     Public Sub FormatResultRoundsMillisecondsUpAndShowsDays()
         Dim cont As New mContestantObject(Nothing)
         Assert.Equal("1:02:04", cont.FormatResult(New TimeSpan(0, 1, 2, 3, 1)))

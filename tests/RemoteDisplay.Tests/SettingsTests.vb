@@ -20,6 +20,11 @@ Public Class SettingsTests
         Assert.Equal(12345, settings.LivestreamPort)
         Assert.True(settings.PreParseCategory)
 
+        ' Local mode points the stream elsewhere for the session; a save keeps the file's address.
+        settings.LivestreamIP = "timing-local"
+        settings.SaveSettings()
+        Assert.Equal("timing.example", New vmSettings(Nothing).LivestreamIP)
+
         settings = LoadFrom("LivestreamPort,abc", "PreParseCategory,no")
         Assert.Equal(11111, settings.LivestreamPort)
         Assert.False(settings.PreParseCategory)
