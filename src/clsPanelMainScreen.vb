@@ -405,20 +405,20 @@ Partial Public MustInherit Class panelMasterObject
         End Set
     End Property
     ''' <summary>
-    ''' Only the position is clamped; width and height are left as set. A value below the working
-    ''' area's edge, or beyond edge plus size, is reset to the edge. Example: with Top 0 and Height
-    ''' 1040, wndTop -50 becomes 0, 1100 becomes 0, and 500 stays.
+    ''' Only the position is clamped; width and height are left as set. wndTop and wndLeft are
+    ''' offsets inside the working area, so a value below 0, or beyond the area's size, is reset to
+    ''' 0. Example: with Height 1040, wndTop -50 becomes 0, 1100 becomes 0, and 500 stays.
     ''' </summary>
     Private Sub SetWindowHeightAndTop()
-        If wndTop < SelectedMonitor.MyMonitor.WorkingArea.Top Then
-            wndTop = SelectedMonitor.MyMonitor.WorkingArea.Top
-        ElseIf wndTop > SelectedMonitor.MyMonitor.WorkingArea.Top + SelectedMonitor.MyMonitor.WorkingArea.Height Then
-            wndTop = SelectedMonitor.MyMonitor.WorkingArea.Top
+        If wndTop < 0 Then
+            wndTop = 0
+        ElseIf wndTop > SelectedMonitor.MyMonitor.WorkingArea.Height Then
+            wndTop = 0
         End If
-        If wndLeft < SelectedMonitor.MyMonitor.WorkingArea.Left Then
-            wndLeft = SelectedMonitor.MyMonitor.WorkingArea.Left
-        ElseIf wndLeft > SelectedMonitor.MyMonitor.WorkingArea.Left + SelectedMonitor.MyMonitor.WorkingArea.Width Then
-            wndLeft = SelectedMonitor.MyMonitor.WorkingArea.Left
+        If wndLeft < 0 Then
+            wndLeft = 0
+        ElseIf wndLeft > SelectedMonitor.MyMonitor.WorkingArea.Width Then
+            wndLeft = 0
         End If
     End Sub
 

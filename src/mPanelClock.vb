@@ -133,6 +133,7 @@ Partial Public Class mPanelClock
             .MyFontStoke = MyFontStoke,
             .MyFontSize = MyFontSize,
             .MyFontFamily = MyFontFamily,
+            .MyFontBold = MyFontBold,
             .SelectedBackgroundColor1 = SelectedBackgroundColor1,
             .SelectedBackgroundColor2 = SelectedBackgroundColor2,
             .MyDegrees = MyDegrees,
@@ -567,6 +568,8 @@ Partial Public Class mPanelClock
         TheClockStates.Add(ClockStates.ShowDateTime)
         TheClockStates.Add(ClockStates.Running)
 
+        ' The timer the JSON constructor started is replaced, so it is stopped first.
+        MyDisplayTimer.Stop()
         MyDisplayTimer = New Windows.Threading.DispatcherTimer()
         MyDisplayTimer.Interval = New System.TimeSpan(0, 0, 0, 0, 100)
 
@@ -580,8 +583,11 @@ Partial Public Class mPanelClock
         If SelectedBackgroundStretch IsNot Nothing Then SelectedBackgroundStretch = ImageStrechList(SelectedBackgroundStretch.KeyValue)
         ' MyBackgroundBrush is not serialized, so after loading it can only be rebuilt from the
         ' saved image path. Trim turns a missing path into "", which File.Exists rejects. This
-        ' runs after deserialization, so it overrides the gradient set by the MyDegrees setter.
-        If System.IO.File.Exists(Trim(BackgroundImageFile)) Then MyBackgroundBrush = New ImageBrush(New BitmapImage(New System.Uri(BackgroundImageFile)))
+        ' runs after deserialization, so it overrides the gradient set by the MyDegrees setter. A
+        ' GIF is shown by its own element, so it clears the brush as choosing it does.
+        If System.IO.File.Exists(Trim(BackgroundImageFile)) Then
+            If System.IO.Path.GetExtension(BackgroundImageFile).ToUpper() = ".GIF" Then MyBackgroundBrush = Nothing Else MyBackgroundBrush = New ImageBrush(New BitmapImage(New System.Uri(BackgroundImageFile)))
+        End If
 
         ' Throws if the parent has no clocks.
         SelectedClock = MyParent.Clocks(0)

@@ -197,9 +197,9 @@ Partial Public Class mPanelLiveView
         _TmpScreens.isCreated = Me.isCreated
         _TmpScreens.FontSize = Me.FontSize
         _TmpScreens.DistanceFilter = Me.DistanceFilter
-        ' This reads through the getter, so a netto source hands over "Finish" rather than its
-        ' stored filter.
-        _TmpScreens.CheckpointFilter = Me.CheckpointFilter
+        ' The stored filter is copied, not the getter's "Finish" of a netto source, so the clone
+        ' gets it back when netto is turned off.
+        _TmpScreens.CheckpointFilter = Me._CheckpointFilter
 
         _TmpScreens.PlaceColumnVisibile = Me.PlaceColumnVisibile
         _TmpScreens.BibColumnVisibile = Me.BibColumnVisibile
@@ -251,6 +251,7 @@ Partial Public Class mPanelLiveView
         _TmpScreens.MyFontStoke = Me.MyFontStoke
         _TmpScreens.MyFontSize = Me.MyFontSize
         _TmpScreens.MyFontFamily = Me.MyFontFamily
+        _TmpScreens.MyFontBold = Me.MyFontBold
 
         _TmpScreens.SelectedBackgroundColor1 = Me.SelectedBackgroundColor1
         _TmpScreens.SelectedBackgroundColor2 = Me.SelectedBackgroundColor2
@@ -723,8 +724,9 @@ Partial Public Class mPanelLiveView
             SelectedBackgroundStretch = ImageStrechList(CInt(SelectedBackgroundStretch.KeyValue))
         End If
         ' A missing, empty or Nothing path leaves the background as it came from the saved angle.
+        ' A GIF is shown by its own element, so it clears the brush as choosing it does.
         If File.Exists(Trim(BackgroundImageFile)) Then
-            MyBackgroundBrush = New ImageBrush(New BitmapImage(New Uri(BackgroundImageFile)))
+            If Path.GetExtension(BackgroundImageFile).ToUpper = ".GIF" Then MyBackgroundBrush = Nothing Else MyBackgroundBrush = New ImageBrush(New BitmapImage(New Uri(BackgroundImageFile)))
         End If
         ResetColWidthsForJSON()
     End Sub

@@ -378,8 +378,9 @@ Partial Public Class mPanelResults
         End If
         ' MyBackgroundBrush is not serialized. It is rebuilt here only when the saved image file
         ' exists. Otherwise it keeps whatever value it had after deserialization.
+        ' A GIF is shown by its own element, so it clears the brush as choosing it does.
         If File.Exists(Trim(BackgroundImageFile)) Then
-            MyBackgroundBrush = New ImageBrush(New BitmapImage(New Uri(BackgroundImageFile)))
+            If Path.GetExtension(BackgroundImageFile).ToUpper = ".GIF" Then MyBackgroundBrush = Nothing Else MyBackgroundBrush = New ImageBrush(New BitmapImage(New Uri(BackgroundImageFile)))
         End If
 
         ResetColWidthsForJSON()
@@ -450,7 +451,7 @@ Partial Public Class mPanelResults
                     Next
                     rc.Close()
                 Catch ex As Exception
-
+                    rc.Abort()
                 End Try
             Else
                 Dim tmpCont As IEnumerable(Of mContestantObject)
@@ -562,6 +563,7 @@ Partial Public Class mPanelResults
         newmObj.MyFontStoke = MyFontStoke
         newmObj.MyFontSize = MyFontSize
         newmObj.MyFontFamily = MyFontFamily
+        newmObj.MyFontBold = MyFontBold
 
 
         newmObj.SelectedBackgroundColor1 = SelectedBackgroundColor1
@@ -576,7 +578,7 @@ Partial Public Class mPanelResults
         newmObj.ImageStrechList = ImageStrechList
         newmObj.SelectedBackgroundStretch = SelectedBackgroundStretch
 
-        For Each tmpWnd In newmObj.MyScreens
+        For Each tmpWnd In MyScreens
             newmObj.MyScreens.Add(tmpWnd)
         Next
 

@@ -313,7 +313,8 @@ Partial Public Class mPanelSpeaker
                     ' Text that IsNumeric accepts is matched against the bib number. Any other
                     ' text is matched as a lower-case substring of FullName.
                     If IsNumeric(SearchFor) Then
-                        sSearch = sSearch & " And BibNumber=" & SearchFor
+                        sSearch = sSearch & " And BibNumber=@" & lValues.Count
+                        lValues.Add(CInt(SearchFor))
                     Else
                         sSearch = sSearch & " And FullName.ToLower().Contains(@" & lValues.Count & ")"
                         lValues.Add(SearchFor.ToLower)
@@ -476,7 +477,7 @@ Partial Public Class mPanelSpeaker
         nuScreen.Fullscreen = Fullscreen
         nuScreen.SelectedContestantViewKey = SelectedContestantViewKey
         nuScreen.SetContPlate()
-        For Each screen In nuScreen.MyScreens
+        For Each screen In MyScreens
             nuScreen.MyScreens.Add(screen)
         Next
         Return nuScreen
@@ -645,8 +646,9 @@ Partial Public Class mPanelSpeaker
                     csLocal.MyMasterPanel = Me
                     Contestants.Add(csLocal)
                 Next
+                client.Close()
             Catch ex As Exception
-
+                client.Abort()
             End Try
             DoSearch()
         End If

@@ -89,6 +89,7 @@ Partial Public Class mPanelTopN
         MP.MyFontStoke = Me.MyFontStoke
         MP.MyFontSize = Me.MyFontSize
         MP.MyFontFamily = Me.MyFontFamily
+        MP.MyFontBold = Me.MyFontBold
 
         ' The colours and MyDegrees are assigned before MyBackgroundBrush. The MyDegrees setter
         ' rebuilds a gradient from the copied colours, and the next line then replaces it with the
@@ -103,7 +104,7 @@ Partial Public Class mPanelTopN
         MP.GifImageVisibility = Me.GifImageVisibility
         MP.ImageStrechList = Me.ImageStrechList
         MP.SelectedBackgroundStretch = Me.SelectedBackgroundStretch
-        For Each w As Window In MP.MyScreens
+        For Each w As Window In Me.MyScreens
             MP.MyScreens.Add(w)
         Next
 
@@ -826,9 +827,11 @@ Partial Public Class mPanelTopN
 
 
         ' MyBackgroundBrush is not serialized, so a saved image background is reloaded from disk.
-        ' If the file is missing, the brush keeps its field default.
+        ' If the file is missing, the brush keeps its field default. A GIF is shown by its own
+        ' element, so it clears the brush as choosing it does.
         If System.IO.File.Exists(Trim(BackgroundImageFile)) Then
-            Dim tmpB As New ImageBrush(New BitmapImage(New Uri(BackgroundImageFile)))
+            Dim tmpB As ImageBrush = Nothing
+            If System.IO.Path.GetExtension(BackgroundImageFile).ToUpper <> ".GIF" Then tmpB = New ImageBrush(New BitmapImage(New Uri(BackgroundImageFile)))
             MyBackgroundBrush = tmpB
         End If
 
@@ -984,10 +987,11 @@ Partial Public Class mPanelTopN
                     _TopNCount -= 1
                     If _TopNCount <= 0 Then Exit For
                 Next
+                MyService.Close()
 
                 Return
             Catch ex As Exception
-
+                MyService.Abort()
             End Try
         Else
             ' The local path filters by distance and, unless the category is "All", by category.
