@@ -31,8 +31,7 @@ Partial Public Class mPanelClock
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             ' Opens a new modeless config window on each run. DataContext is this clock object
@@ -141,8 +140,7 @@ Partial Public Class mPanelClock
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.ClosePanel()
@@ -156,8 +154,7 @@ Partial Public Class mPanelClock
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.OpenPanel()

@@ -179,8 +179,7 @@ Partial Public Class mPanelClock
     Private Sub SelectColorForBorder(Target As String)
         Dim SelColor As Color
         ' SelColor is used only when the dialog returns True.
-        Dim b As Boolean = ColorPickerWPF.ColorPickerWindow.ShowDialog(SelColor)
-        If b = True Then
+        If ColorPickerWPF.ColorPickerWindow.ShowDialog(SelColor) Then
 
             ' Target must match the command parameter text exactly. Any other value leaves every
             ' setting unchanged.

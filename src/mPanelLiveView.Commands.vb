@@ -70,8 +70,7 @@ Partial Public Class mPanelLiveView
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             ' A new modeless window opens on each run; all of them share this one view-model
@@ -90,8 +89,7 @@ Partial Public Class mPanelLiveView
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.ClosePanel()
@@ -109,8 +107,7 @@ Partial Public Class mPanelLiveView
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.OpenPanel()

@@ -70,8 +70,7 @@ Partial Public Class mPanelResults
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             ' Each run opens another modeless window bound to this same results object; edits
@@ -90,8 +89,7 @@ Partial Public Class mPanelResults
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             ' Close and open commands stay enabled whatever the panel's current state.
@@ -106,8 +104,7 @@ Partial Public Class mPanelResults
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.OpenPanel()

@@ -31,8 +31,7 @@ Partial Public Class mPanelSpeaker
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         ''' <summary>
         ''' A new modeless window opens on each run, bound to this same speaker object; several
@@ -56,8 +55,7 @@ Partial Public Class mPanelSpeaker
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.ClosePanel()
@@ -71,8 +69,7 @@ Partial Public Class mPanelSpeaker
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.OpenPanel()

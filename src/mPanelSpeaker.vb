@@ -1,4 +1,4 @@
-Imports ColorPicker
+Imports ColorPickerWPF
 Imports Newtonsoft.Json
 Imports System.Collections.ObjectModel
 Imports System.Linq.Dynamic

@@ -128,8 +128,7 @@ Partial Public Class mPanelTopN
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             ' Every run opens a new modeless window whose DataContext is this same panel
@@ -148,8 +147,7 @@ Partial Public Class mPanelTopN
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.ClosePanel()
@@ -163,8 +161,7 @@ Partial Public Class mPanelTopN
             MyData = sVM
         End Sub
         Public Overrides Function CanExecute(parameter As Object) As Boolean
-            Dim tReturn As Boolean = True
-            Return tReturn
+            Return True
         End Function
         Public Overrides Sub Execute(parameter As Object)
             MyData.OpenPanel()

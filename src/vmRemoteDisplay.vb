@@ -1613,7 +1613,7 @@ Public Class vmRemoteDisplay
 
         ' This must stay the first clock, because broadcasts always overwrite Clocks(0) with the
         ' event clock time.
-        Clocks.Add(New KeyPairObject(CType("iPico Controlled", String), 0))
+        Clocks.Add(New KeyPairObject("iPico Controlled", 0))
 
         MySettings = New vmSettings(Me)
         ' The probes read MySettings, so the saved hosts are tested only once it is set.
