@@ -69,8 +69,8 @@ Imports System.Runtime.Serialization
                 Else
                     RaceInfo.Clear()
                 End If
-                For Each dRequestHeader In cs.RaceInfo
-                    RaceInfo.Add(dRequestHeader.Clone)
+                For Each oInfo In cs.RaceInfo
+                    RaceInfo.Add(oInfo.Clone)
                 Next
             End SyncLock
         End If

@@ -226,16 +226,16 @@ Public Class mConnectionIPPortObject
                     Exit Select
                 Case "MESSAGE"
                     Dim sOut As String = ""
-                    Dim IcA As Integer = 0
+                    Dim iPart As Integer = 0
                     For Each Val As String In sArray
-                        If IcA > 0 Then
-                            If IcA > 1 Then
+                        If iPart > 0 Then
+                            If iPart > 1 Then
                                 sOut &= "=" & Val
                             Else
                                 sOut = Val
                             End If
                         End If
-                        IcA += 1
+                        iPart += 1
                     Next
                     Try
                         sOut = sOut.Split("=")(0)

@@ -350,8 +350,8 @@ Public Class mContestantObject
     No.ContestantState = Me.ContestantState
     No.IsNetto = Me.IsNetto
     No.Checkpoints = New ObjectModel.ObservableCollection(Of mCheckpointObject)
-    For Each o0 In Me.Checkpoints
-      No.Checkpoints.Add(o0.Clone)
+    For Each oCheckpoint In Me.Checkpoints
+      No.Checkpoints.Add(oCheckpoint.Clone)
     Next
     No.LastCheckpointIndex = Me.LastCheckpointIndex
     Return No
@@ -373,14 +373,14 @@ Public Class mContestantObject
     Me.GunResult = cs.GunResult
     Me.MatResult = cs.MatResult
     Me.IsNetto = cs.IsNetto
-    Dim i0 As Integer
+    Dim iIndex As Integer
     ' Checkpoints are merged by position: the ith one here takes the ith one from cs. If cs has
     ' fewer, the index error ends the loop and the rest keep their old values. If cs has more,
     ' the extras are ignored.
     Try
-      For Each o0 In Me.Checkpoints
-        o0.Merge(cs.Checkpoints(i0))
-        i0 += 1
+      For Each oCheckpoint In Me.Checkpoints
+        oCheckpoint.Merge(cs.Checkpoints(iIndex))
+        iIndex += 1
       Next
     Catch ex As Exception
 
@@ -436,8 +436,8 @@ Public Class mContestantObject
     Me.Checkpoints.Clear()
 
     If cs.Checkpoints IsNot Nothing Then
-      For Each o0 In cs.Checkpoints
-        Dim No As New mCheckpointObject(o0)
+      For Each oCheckpoint In cs.Checkpoints
+        Dim No As New mCheckpointObject(oCheckpoint)
         Me.Checkpoints.Add(No)
       Next
     End If
@@ -506,18 +506,18 @@ Public Class mContestantObject
     End Select
   End Sub
   Private Function GetFlagFile() As String
-    Dim s0 As String = Nothing
+    Dim sFlagFile As String = Nothing
     ' The file name is the affiliation text as stored. The first match wins, in the order gif,
     ' png, jpg.
-    Dim s00 As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\pelviRiaWizRemoteDisplayV2\Flags\"
-    If IO.File.Exists(s00 & Me._Affiliation & ".gif") Then
-      s0 = s00 & Me._Affiliation & ".gif"
-    ElseIf IO.File.Exists(s00 & Me._Affiliation & ".png") Then
-      s0 = s00 & Me._Affiliation & ".png"
-    ElseIf IO.File.Exists(s00 & Me._Affiliation & ".jpg") Then
-      s0 = s00 & Me._Affiliation & ".jpg"
+    Dim sFlagFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\pelviRiaWizRemoteDisplayV2\Flags\"
+    If IO.File.Exists(sFlagFolder & Me._Affiliation & ".gif") Then
+      sFlagFile = sFlagFolder & Me._Affiliation & ".gif"
+    ElseIf IO.File.Exists(sFlagFolder & Me._Affiliation & ".png") Then
+      sFlagFile = sFlagFolder & Me._Affiliation & ".png"
+    ElseIf IO.File.Exists(sFlagFolder & Me._Affiliation & ".jpg") Then
+      sFlagFile = sFlagFolder & Me._Affiliation & ".jpg"
     End If
-    Return s0
+    Return sFlagFile
   End Function
   ''' <summary>
   ''' Formats a span as [d ][h:]mm:ss. Any nonzero millisecond part rounds up to the next second:
@@ -735,9 +735,9 @@ Public Class mContestantObject
     Me._TotalDistance = cs.TotalDistance
     Me._TotalDistanceString = cs.TotalDistanceString
     Me.Checkpoints = New ObjectModel.ObservableCollection(Of mCheckpointObject)
-    For Each ch0 In cs.Checkpoints
+    For Each oCheckpoint In cs.Checkpoints
 
-      Me.Checkpoints.Add(New mCheckpointObject(ch0))
+      Me.Checkpoints.Add(New mCheckpointObject(oCheckpoint))
     Next
 
   End Sub
@@ -762,9 +762,9 @@ Public Class mContestantObject
     Me._TotalDistance = cs.TotalDistance
     Me._TotalDistanceString = cs.TotalDistanceString
     Me.Checkpoints = New ObjectModel.ObservableCollection(Of mCheckpointObject)
-    For Each ch0 In cs.Checkpoints
+    For Each oCheckpoint In cs.Checkpoints
 
-      Me.Checkpoints.Add(New mCheckpointObject(ch0))
+      Me.Checkpoints.Add(New mCheckpointObject(oCheckpoint))
     Next
   End Sub
   ''' <summary>
