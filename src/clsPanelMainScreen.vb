@@ -441,7 +441,7 @@ Partial Public MustInherit Class panelMasterObject
     ''' <summary>
     ''' The default is Maximized, which matches EnableXY defaulting to False.
     ''' </summary>
-    Private _Fullscreen As WindowState = 2
+    Private _Fullscreen As WindowState = WindowState.Maximized
     Public Property Fullscreen As WindowState
         Get
             Return _Fullscreen
@@ -455,18 +455,18 @@ Partial Public MustInherit Class panelMasterObject
             ' EnableXY becomes True only for Normal and False only for Maximized. Minimized and
             ' any other value leave it as it was.
             Select Case _Fullscreen
-                Case 0 'Normal
+                Case WindowState.Normal
                     EnableXY = True
-                Case 2 'Maximized
+                Case WindowState.Maximized
                     EnableXY = False
             End Select
         End Set
     End Property
 
     ''' <summary>
-    ''' The default 1 is SingleBorderWindow.
+    ''' The default is SingleBorderWindow.
     ''' </summary>
-    Private _WndStyle As WindowStyle = 1
+    Private _WndStyle As WindowStyle = WindowStyle.SingleBorderWindow
     Public Property WndStyle As WindowStyle
         Get
             Return _WndStyle
